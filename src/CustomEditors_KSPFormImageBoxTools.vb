@@ -50,6 +50,7 @@ End Class
     Private iAlpha As Integer = 120
 
     Public Sub New(ByVal nParent As KSPFormImageBox)
+        MyBase.New()
         Parent = nParent
         InitializeComponent()
         Me.SetStyle(ControlStyles.AllPaintingInWmPaint, True)

@@ -51,6 +51,11 @@ Public Class KSPFormColorCollectionConverter
     End Function
 End Class
 
+<TypeConverter(GetType(KSPFormColorCollectionConverter)), Editor(GetType(KSPFormColorCollectionEditor), GetType(UITypeEditor))> _
+Public Class KSPFormColorCollection
+    Inherits System.Collections.ObjectModel.Collection(Of Color)
+End Class
+
 Friend Class KSPFormColorCollectionEditor
     Inherits CollectionEditor
     Private cfForm As CollectionEditor.CollectionForm

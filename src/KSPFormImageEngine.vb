@@ -332,6 +332,22 @@ Partial Public Class KSPFormImageEngine
 
 #Region "Zoom"
 
+    ''' <summary>
+    ''' Draws CurrentImage at Factor times its size, e.g. 200x100 at 0.5 gives 100x50; CurrentImage
+    ''' itself is left as it is.
+    ''' </summary>
+    Private Function Zoom(ByVal Factor As Double) As Image
+        dblZoomFactor = Factor
+        szImageSize = New Size(CInt(CurrentImage.Width * Factor), CInt(CurrentImage.Height * Factor))
+
+        Dim bmpZoom As New Bitmap(szImageSize.Width, szImageSize.Height)
+        Dim tempGraphics As Graphics = Graphics.FromImage(bmpZoom)
+        tempGraphics.InterpolationMode = InterpolationMode.HighQualityBicubic
+        tempGraphics.DrawImage(CurrentImage, 0, 0, szImageSize.Width, szImageSize.Height)
+        tempGraphics.Dispose()
+
+        Return bmpZoom
+    End Function
 
     ''' <summary>
     ''' Zoom in the image by a known value
