@@ -17,6 +17,7 @@ Public Class ImageBoxTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         form.Dispose()
+        Directory.Delete(folder, True)
     End Sub
 
     ''' <summary>Writes a w x h PNG with one red pixel at (1, 1) and returns its path.</summary>

@@ -97,5 +97,6 @@ Public Class ImageEngineTests
         engine.WatermarkType = KSPFormImageEngine.wWatermarkType.ImageWatermark
         engine.WatermarkImage = file
         Assert.Throws(Of Exception)(Sub() engine.ExecuteWatermarking())
+        IO.File.Delete(file)
     End Sub
 End Class
