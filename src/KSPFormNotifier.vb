@@ -25,6 +25,14 @@ Public Class KSPFormNotifier
     Private bAppearing As Boolean
     Public bShouldRemainVisible As Boolean
 
+    Public Sub New()
+        MyBase.New()
+        fNotifier = New KSPFormNotifierForm(Me)
+        tmWait = New Timer
+        tmAnimation = New Timer
+        bAppearing = True
+    End Sub
+
 #Region "Properties"
 
     <DefaultValue(True), Category("Style")> _
@@ -36,7 +44,7 @@ Public Class KSPFormNotifier
             bCloseButtonVisible = value
         End Set
     End Property
-    Private bCloseButtonVisible As Boolean
+    Private bCloseButtonVisible As Boolean = True
 
     <Category("Style"), Description("Should the client area of the Notifier have a gradient")> _
     Public Property ClientGradient() As Boolean
@@ -80,7 +88,7 @@ Public Class KSPFormNotifier
             clSlint1 = value
         End Set
     End Property
-    Private clSlint1 As Color
+    Private clSlint1 As Color = Color.Blue
 
 
     <Category("Style"), DefaultValue(GetType(Color), "Blue")> _
@@ -92,7 +100,7 @@ Public Class KSPFormNotifier
             clSlint2 = value
         End Set
     End Property
-    Private clSlint2 As Color
+    Private clSlint2 As Color = Color.Blue
 
     <Category("Style")> _
     Public Property ClientGradientColor1() As Color
@@ -103,7 +111,7 @@ Public Class KSPFormNotifier
             clGColor1 = value
         End Set
     End Property
-    Private clGColor1 As Color
+    Private clGColor1 As Color = Color.White
 
     <Category("Style")> _
     Public Property ClientGradientColor2() As Color
@@ -125,7 +133,7 @@ Public Class KSPFormNotifier
             clTitle = value
         End Set
     End Property
-    Private clTitle As Color
+    Private clTitle As Color = Color.Gray
 
     <Category("Text"), DefaultValue(GetType(Color), "Gray")> _
     Public Property MessageColor() As Color
@@ -136,7 +144,7 @@ Public Class KSPFormNotifier
             clMSG = value
         End Set
     End Property
-    Private clMSG As Color
+    Private clMSG As Color = Color.Gray
 
     <Category("Style"), DefaultValue(GetType(Color), "WindowFrame")> _
     Public Property BorderColor() As Color
@@ -147,7 +155,7 @@ Public Class KSPFormNotifier
             clBorder = value
         End Set
     End Property
-    Private clBorder As Color
+    Private clBorder As Color = SystemColors.WindowFrame
 
     <Category("Style"), DefaultValue(GetType(Color), "WindowFrame")> _
     Public Property ButtonBorderColor() As Color
@@ -158,7 +166,7 @@ Public Class KSPFormNotifier
             clCloseBorder = value
         End Set
     End Property
-    Private clCloseBorder As Color
+    Private clCloseBorder As Color = SystemColors.WindowFrame
 
     <Category("Style"), DefaultValue(GetType(Color), "Highlight")> _
     Public Property ButtonHoverColor() As Color
@@ -169,7 +177,7 @@ Public Class KSPFormNotifier
             clCloseHover = value
         End Set
     End Property
-    Private clCloseHover As Color
+    Private clCloseHover As Color = SystemColors.Highlight
 
     <Category("Style"), DefaultValue(GetType(Color), "HotTrack")> _
     Public Property LinkHoverColor() As Color
@@ -180,7 +188,7 @@ Public Class KSPFormNotifier
             clLinkHover = value
         End Set
     End Property
-    Private clLinkHover As Color
+    Private clLinkHover As Color = SystemColors.HotTrack
 
     <Category("Text")> _
     Public Property MessageFont() As Font
@@ -191,7 +199,7 @@ Public Class KSPFormNotifier
             ftMSGFont = value
         End Set
     End Property
-    Private ftMSGFont As Font
+    Private ftMSGFont As Font = Control.DefaultFont
 
     <Category("Text")> _
     Public Property TitleFont() As Font
@@ -202,7 +210,7 @@ Public Class KSPFormNotifier
             ftTitle = value
         End Set
     End Property
-    Private ftTitle As Font
+    Private ftTitle As Font = Control.DefaultFont
 
     <Category("Image")> _
     Public Property ImagePosition() As Point
@@ -289,7 +297,7 @@ Public Class KSPFormNotifier
             iSlintHeight = value
         End Set
     End Property
-    Private iSlintHeight As Integer
+    Private iSlintHeight As Integer = 9
 
     <Category("Animation"), DefaultValue(1)> _
     Public Property Speed() As Integer
@@ -300,7 +308,7 @@ Public Class KSPFormNotifier
             iSpeed = value
         End Set
     End Property
-    Private iSpeed As Integer
+    Private iSpeed As Integer = 1
 
     <Category("Animation"), DefaultValue(3000)> _
     Public Property Delay() As Integer
@@ -311,7 +319,7 @@ Public Class KSPFormNotifier
             iDelay = value
         End Set
     End Property
-    Private iDelay As Integer
+    Private iDelay As Integer = 3000
 
     <Category("Style")> _
     Public Property Size() As Size
@@ -329,7 +337,7 @@ Public Class KSPFormNotifier
             szSize = value
         End Set
     End Property
-    Private szSize As Size
+    Private szSize As Size = New Size(400, 100)
 
     <Category("Animation")> _
     Public Property AnimationType() As NotifierAnimationType

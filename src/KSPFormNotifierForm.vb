@@ -19,6 +19,7 @@ Imports ZalraLor.KSPFormNotifier
     ''' </summary>
     Public Sub New(ByVal Parent As KSPFormNotifier)
         MyBase.New()
+        InitializeComponent()
         pParent = Parent
 
         ' Double buffering with all painting in WM_PAINT avoids flicker from the repaint on

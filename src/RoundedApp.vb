@@ -192,9 +192,9 @@ Public Class KSPFormFadeEngine
     Private iStartOpacityReturn As Integer = 0
     Private iStartOpacity As Single
     Private iEndopacityReturn As Integer = 100
-    Private iEndOpacity As Single
+    Private iEndOpacity As Single = 1
     Private iSpeed As Integer = 1
-    Private iStep As Single
+    Private iStep As Single = 0.01
     Private iCurrentOpacity As Single
     Private iCurrentOpacity1 As Single
 
