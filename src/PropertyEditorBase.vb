@@ -26,9 +26,11 @@ Public MustInherit Class PropertyEditorBase
 
     Public Overrides Function GetEditStyle(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.Drawing.Design.UITypeEditorEditStyle
         Try
-            ' Builds the control only to pick the style; any exception, such as a missing property
-            ' descriptor, falls back to DropDown.
-            Dim ctrl As Control = GetEditControl(context.PropertyDescriptor.Name, context.PropertyDescriptor.GetValue(context.Instance))
+            ' Builds the control only to pick the style, unless an edit has made one: a grid asks
+            ' again while the drop-down is open, and a new control would replace the one shown in
+            ' the subclass. Any exception, such as a missing property descriptor, falls back to
+            ' DropDown.
+            Dim ctrl As Control = If(m_EditControl, GetEditControl(context.PropertyDescriptor.Name, context.PropertyDescriptor.GetValue(context.Instance)))
             If TypeOf ctrl Is Form Then
                 Return UITypeEditorEditStyle.Modal
             End If
@@ -99,10 +101,12 @@ Public MustInherit Class PropertyEditorBase
 
     ''' <summary>
     ''' Lets the edit control end the drop-down itself; does nothing until EditValue has obtained
-    ''' the service.
+    ''' the service. A control placed in a drop-down that is not shown yet reads as hidden too, so
+    ''' only a control that hides itself in a shown drop-down closes it.
     ''' </summary>
     Public Sub CloseDropDownWindow()
-        If Me.IEditorService IsNot Nothing Then
+        If Me.IEditorService IsNot Nothing AndAlso m_EditControl IsNot Nothing AndAlso _
+            m_EditControl.Parent IsNot Nothing AndAlso m_EditControl.Parent.Visible Then
             IEditorService.CloseDropDown()
         End If
     End Sub
