@@ -13,12 +13,12 @@ Public Class TextBoxTests
             Return Not e.Handled
         End Function
 
-        Public Function Paste(keys As Keys) As Boolean
+        Public Function PressPaste(keys As Keys) As Boolean
             SelectionStart = Text.Length
             Return Not ProcessCmdKey(New Message(), keys)
         End Function
 
-        Public Sub Leave()
+        Public Sub LeaveTheBox()
             OnLeave(EventArgs.Empty)
         End Sub
     End Class
@@ -57,21 +57,21 @@ Public Class TextBoxTests
         box.NumericType = KSPFormTextBox.NumType.Integer
         box.Text = "12"
         Clipboard.SetText("x")
-        Assert.False(box.Paste(Keys.Control Or Keys.V))
-        Assert.False(box.Paste(Keys.Shift Or Keys.Insert))
+        Assert.False(box.PressPaste(Keys.Control Or Keys.V))
+        Assert.False(box.PressPaste(Keys.Shift Or Keys.Insert))
         Clipboard.SetText("3")
-        Assert.True(box.Paste(Keys.Control Or Keys.V))
+        Assert.True(box.PressPaste(Keys.Control Or Keys.V))
     End Sub
 
     <Fact>
     Public Sub LeavingEmptiesInvalidTextAndNormalisesZero()
         box.NumericType = KSPFormTextBox.NumType.Decimal
         box.Text = "0.00"
-        box.Leave()
+        box.LeaveTheBox()
         Assert.Equal("0", box.Text)
 
         box.Text = "-"
-        box.Leave()
+        box.LeaveTheBox()
         Assert.Equal("", box.Text)
     End Sub
 
