@@ -247,6 +247,7 @@ Partial Public Class KSPFormImageEngine
             ' The result is returned through Zoom at the unchanged ZoomFactor, so the view keeps
             ' its current scale.
             EffectImage = Zoom(ZoomFactor)
+            RaiseEvent EffectComplete()
         Catch
             EffectImage = UndoImage
         End Try
@@ -275,6 +276,7 @@ Partial Public Class KSPFormImageEngine
                     tempGraphics.Dispose()
 
                     EffectImage = Zoom(ZoomFactor)
+                    RaiseEvent EffectComplete()
                 Catch
                     EffectImage = UndoImage
                 End Try
@@ -295,6 +297,7 @@ Partial Public Class KSPFormImageEngine
                     tempGraphics.Dispose()
 
                     EffectImage = Zoom(ZoomFactor)
+                    RaiseEvent EffectComplete()
                 Catch
                     EffectImage = UndoImage
                 End Try
@@ -315,6 +318,7 @@ Partial Public Class KSPFormImageEngine
                     tempGraphics.Dispose()
 
                     EffectImage = Zoom(ZoomFactor)
+                    RaiseEvent EffectComplete()
                 Catch
                     EffectImage = UndoImage
                 End Try
@@ -483,6 +487,7 @@ Partial Public Class KSPFormImageEngine
         bm_source = Nothing
         gr_dest = Nothing
 
+        RaiseEvent WatermarkCompleted()
         Return Zoom(ZoomFactor)
 
     End Function
@@ -515,6 +520,7 @@ Partial Public Class KSPFormImageEngine
         bm_dest = Nothing
         bm_source = Nothing
 
+        RaiseEvent WatermarkCompleted()
         Return Zoom(ZoomFactor)
 
     End Function

@@ -25,9 +25,12 @@ Public Class ImageEngineTests
     Public Sub EffectImageAppliesItsMatrixAndKeepsUndo(mode As ImageMode, r As Integer, g As Integer, b As Integer)
         SetCurrent(20, 10)
         engine.ZoomIn(1)
+        Dim completed As Integer
+        AddHandler engine.EffectComplete, Sub() completed += 1
 
         Dim result As Image = engine.EffectImage(mode)
 
+        Assert.Equal(1, completed)
         Assert.Equal({r, g, b}, Rgb(engine.CurrentImage, 5, 5))
         Assert.Equal({200, 100, 50}, Rgb(engine.UndoImage, 5, 5))
         Assert.Equal(New Size(40, 20), result.Size)
@@ -36,7 +39,10 @@ Public Class ImageEngineTests
     <Fact>
     Public Sub NeutralBrightnessLeavesPixels()
         SetCurrent(20, 10)
+        Dim completed As Integer
+        AddHandler engine.EffectComplete, Sub() completed += 1
         engine.EffectImage(engine.BrightnessColorMatrix(5))
+        Assert.Equal(1, completed)
         Assert.Equal({200, 100, 50}, Rgb(engine.CurrentImage, 5, 5))
     End Sub
 
@@ -69,8 +75,11 @@ Public Class ImageEngineTests
         engine.WatermarkType = KSPFormImageEngine.wWatermarkType.TextWatermark
         engine.WatermarkLocation = KSPFormImageEngine.wWatermarkLocation.BottomRight
         engine.WatermarkText = "MARK"
+        Dim completed As Integer
+        AddHandler engine.WatermarkCompleted, Sub() completed += 1
 
         Assert.NotNull(engine.ExecuteWatermarking())
+        Assert.Equal(1, completed)
 
         Dim changed As New List(Of Point)
         For x As Integer = 0 To 199
@@ -86,6 +95,8 @@ Public Class ImageEngineTests
     <Fact>
     Public Sub WatermarkErrorsAndEmptyText()
         SetCurrent(20, 10)
+        Dim completed As Integer
+        AddHandler engine.WatermarkCompleted, Sub() completed += 1
         engine.WatermarkType = KSPFormImageEngine.wWatermarkType.TextWatermark
         engine.WatermarkText = ""
         Assert.Null(engine.ExecuteWatermarking())
@@ -97,6 +108,7 @@ Public Class ImageEngineTests
         engine.WatermarkType = KSPFormImageEngine.wWatermarkType.ImageWatermark
         engine.WatermarkImage = file
         Assert.Throws(Of Exception)(Sub() engine.ExecuteWatermarking())
+        Assert.Equal(0, completed)
         IO.File.Delete(file)
     End Sub
 End Class

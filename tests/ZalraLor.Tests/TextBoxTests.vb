@@ -75,6 +75,41 @@ Public Class TextBoxTests
         Assert.Equal("", box.Text)
     End Sub
 
+    ''' <summary>Repaints the box and counts the red pixels over it on screen.</summary>
+    Private Function RedPixelsOnScreen() As Integer
+        box.Refresh()
+        Dim area As Rectangle = box.RectangleToScreen(box.ClientRectangle)
+        Dim red As Integer
+        Using shot As New Bitmap(area.Width, area.Height)
+            Using g As Graphics = Graphics.FromImage(shot)
+                g.CopyFromScreen(area.Location, Point.Empty, area.Size)
+            End Using
+            For x As Integer = 0 To area.Width - 1
+                For y As Integer = 0 To area.Height - 1
+                    Dim c As Color = shot.GetPixel(x, y)
+                    If c.R > 200 AndAlso c.G < 100 AndAlso c.B < 100 Then red += 1
+                Next
+            Next
+        End Using
+        Return red
+    End Function
+
+    <Fact>
+    Public Sub WatermarkShowsOnAnEmptyUnfocusedBoxOnly()
+        Dim other As New Button()
+        form.Controls.Add(other)
+        box.WaterText = "Amount"
+        box.WaterColor = Color.Red
+        form.Show()
+        other.Focus()
+        Application.DoEvents()
+        Assert.False(box.Focused)
+
+        Assert.True(RedPixelsOnScreen() > 0)
+        box.Text = "12"
+        Assert.Equal(0, RedPixelsOnScreen())
+    End Sub
+
     <Fact>
     Public Sub GeneratorsGiveStringsOfTheirSets()
         Assert.Matches("^[A-Za-z]{12}$", box.GenerateRandomString(12))
