@@ -72,7 +72,7 @@ Friend Class KSPFormColorCollectionEditor
     Public Overrides Function EditValue(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal provider As System.IServiceProvider, ByVal value As Object) As Object
         ' While that form is visible, no second form is opened from this editor.
         If Not cfForm Is Nothing AndAlso cfForm.Visible Then
-            Return New KSPFormColorCollectionEditor(Me.CollectionType)
+            Return value
         Else
             Return MyBase.EditValue(context, provider, value)
         End If

@@ -473,9 +473,13 @@ Public Class KSPFormNotifier
     End Enum
 
     ''' <summary>
-    ''' Hides at once, without the out animation, then raises Close.
+    ''' Hides at once, without the out animation, then raises Close. Like a completed hide, it
+    ''' stops both timers and sets the direction back to moving in, so the next Show starts over.
     ''' </summary>
     Private Sub fNotifier_CloseClick() Handles fNotifier.CloseClick
+        tmWait.Stop()
+        tmAnimation.Stop()
+        bAppearing = True
         fNotifier.Hide()
         RaiseEvent Close()
 

@@ -145,7 +145,7 @@ Imports ZalraLor.KSPFormNotifier
     Private Sub KSPFormNotifierForm_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
         ' The two hit tests are independent, so a release inside both rectangles raises both
         ' events, CloseClick first.
-        If rcClose.Contains(e.X, e.Y) = True Then
+        If Parent.CloseButton = True AndAlso rcClose.Contains(e.X, e.Y) = True Then
             RaiseEvent CloseClick()
         End If
         If rcText.Contains(e.X, e.Y) = True Then
@@ -336,6 +336,9 @@ Imports ZalraLor.KSPFormNotifier
         Else
             painter.DrawString(Parent.TitleText, Parent.TitleFont, New System.Drawing.SolidBrush(Parent.TitleColor), nTextPadd, Parent.TextPadding.Top + Parent.SlintHeight)
         End If
+        TitleBrush.Dispose()
+        GlassBrush.Dispose()
+        SolidClient.Dispose()
         painter = Nothing
     End Sub
 End Class

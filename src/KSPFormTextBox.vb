@@ -89,7 +89,7 @@ Public Class KSPFormTextBox
         End Get
         Set(ByVal Value As String)
 
-            If (MyBase.Text = "") Or (MyBase.Text.Length = 0) Then strWaterText = (Value.Trim())
+            strWaterText = (Value.Trim())
             Me.Invalidate()
 
         End Set
@@ -154,7 +154,7 @@ Public Class KSPFormTextBox
     End Property
 
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)
-        If (Me.Text.Length > 0) Or ((Me.Text <> "") And bClearOnFocus) Then
+        If (Me.Text <> "") And bClearOnFocus Then
             Me.Text = String.Empty
         End If
         MyBase.OnEnter(e)
@@ -304,7 +304,7 @@ Public Class KSPFormTextBox
     End Function
 
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-        If (keyData = (Keys.Control Or Keys.V)) OrElse (keyData = (Keys.Shift Or Keys.Insert)) Then
+        If bisNumeric AndAlso ((keyData = (Keys.Control Or Keys.V)) OrElse (keyData = (Keys.Shift Or Keys.Insert))) Then
             Dim data As IDataObject = Clipboard.GetDataObject()
             Dim s As String = MyBase.Text.Substring(0, SelectionStart) + DirectCast(data.GetData(DataFormats.Text), String) + MyBase.Text.Substring(SelectionStart + SelectionLength)
             If Not IsValid(s, True) Then
@@ -326,6 +326,7 @@ Public Class KSPFormTextBox
             T = NextSecure(rng, 0, all.Count)
             strReturn += all(T).ToString
         Next
+        rng.Dispose()
         Return strReturn
 
     End Function
@@ -339,6 +340,7 @@ Public Class KSPFormTextBox
             c = Convert.ToChar(NextSecure(rng, 65, 91))
             builder.Append(c)
         Next i
+        rng.Dispose()
         If Lowercase = True Then
             Return builder.ToString().ToLower()
         Else
@@ -365,19 +367,20 @@ Public Class KSPFormTextBox
             T = NextSecure(rng, 0, all.Count)
             strReturn += all(T).ToString
         Next
+        rng.Dispose()
         Return strReturn
 
     End Function
 
     Function newRandomNumber(ByVal minimum As Integer, ByVal maximum As Integer) As Integer
-        Dim rndNumber As New System.Random
+        Static rndNumber As New System.Random
         Dim returnValue As Integer
         returnValue = rndNumber.Next(minimum, Math.Max(minimum, maximum))
         Return returnValue
     End Function
 
     Function newRandomNumber(ByVal Length As Integer) As Integer
-        Dim rndNumber As New System.Random
+        Static rndNumber As New System.Random
         Dim returnValue As Integer
         returnValue = rndNumber.Next(0, Length)
         Return returnValue
@@ -412,6 +415,7 @@ Public Class KSPFormTextBox
         End Select
         sourceData = System.Text.Encoding.UTF8.GetBytes(source)
         hashData = hashAlgo.ComputeHash(sourceData)
+        hashAlgo.Dispose()
         Return Convert.ToBase64String(hashData)
     End Function
 
@@ -506,6 +510,7 @@ Public Class KSPFormTextBox
                 lastGroupIdx -= 1
             End If
         Next i
+        rng.Dispose()
 
         Return New [String](password)
     End Function

@@ -144,6 +144,7 @@ Public Class KSPFormFadeEngine
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            tmAnimate.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub
@@ -225,7 +226,7 @@ Public Class KSPFormFadeEngine
             Me.iStartOpacityReturn = Value
 
             ' This maps a percentage to a Form opacity, e.g. 37 becomes 0.37. The rounding keeps
-            ' it to two places so the tick handler's equality test can match it.
+            ' it to two places, as the tick handler rounds the opacity it compares with it.
             Dim myCalcValue As Single = CSng(Value / 100)
             Me.iStartOpacity = CSng(Math.Round(myCalcValue, 2))
             RaiseEvent StartOpacityChanged()
@@ -378,10 +379,10 @@ Public Class KSPFormFadeEngine
                     RaiseEvent FadingIn()
 
                     Me.iCurrentOpacity = CSng(Math.Round(Me.fForm.Opacity, 2))
-                    ' The fade ends only when the opacity, rounded to two places, equals the end
-                    ' opacity exactly. Both values are rounded to hundredths, so an increment that
-                    ' steps onto the target, such as 0.05 from 0.20 to 0.80, stops cleanly.
-                    If Me.iCurrentOpacity = Me.iEndOpacity Then
+                    ' The fade ends on the first step whose opacity, rounded to two places, reaches
+                    ' the end opacity: 0.05 from 0.20 to 0.80 stops on 0.80, and 0.03 from 0 stops
+                    ' on 0.81.
+                    If Me.iCurrentOpacity >= Me.iEndOpacity Then
                         Me.tmAnimate.Stop()
                         RaiseEvent FadeInComplete()
                     End If
@@ -393,7 +394,7 @@ Public Class KSPFormFadeEngine
                     Me.iCurrentOpacity = CSng(Math.Round(Me.fForm.Opacity, 2))
                     ' Fading out ends at StartOpacity, not at zero. The start value also acts as
                     ' the floor for a fade-out.
-                    If Me.iCurrentOpacity = Me.iStartOpacity Then
+                    If Me.iCurrentOpacity <= Me.iStartOpacity Then
                         Me.tmAnimate.Stop()
                         ' The form closes only after the timer has stopped, so a later tick never
                         ' touches a closed form.
@@ -406,7 +407,7 @@ Public Class KSPFormFadeEngine
                     RaiseEvent FadingIn()
 
                     Me.iCurrentOpacity = CSng(Math.Round(Me.fnewForm.Opacity, 2))
-                    If Me.iCurrentOpacity = Me.iEndOpacity Then
+                    If Me.iCurrentOpacity >= Me.iEndOpacity Then
                         Me.tmAnimate.Stop()
                         RaiseEvent NewFormFadeInComplete()
                     End If
@@ -417,7 +418,7 @@ Public Class KSPFormFadeEngine
 
                     Me.iCurrentOpacity = CSng(Math.Round(Me.fnewForm.Opacity, 2))
 
-                    If Me.iCurrentOpacity = Me.iStartOpacity Then
+                    If Me.iCurrentOpacity <= Me.iStartOpacity Then
                         Me.tmAnimate.Stop()
                         ' A form that has faded out is hidden, not closed, so it can be faded in
                         ' again with FadeNewFormIn.
@@ -437,7 +438,7 @@ Public Class KSPFormFadeEngine
                     ' The crossfade stops when either form reaches its target, whichever comes
                     ' first. Only the outgoing form is hidden, and the incoming form keeps
                     ' whatever opacity it has reached.
-                    If Me.iCurrentOpacity = Me.iStartOpacity Or Me.iCurrentOpacity1 = Me.iEndOpacity Then
+                    If Me.iCurrentOpacity <= Me.iStartOpacity Or Me.iCurrentOpacity1 >= Me.iEndOpacity Then
                         Me.tmAnimate.Stop()
                         Me.fFadeOutForm.Hide()
                         RaiseEvent CrossFadeComplete()

@@ -30,6 +30,20 @@ Public Class FadeEngineTests
     End Sub
 
     <Fact>
+    Public Sub FadeInStopsAtAnEndOpacityItsIncrementSkipsOver()
+        Dim completed As Integer
+        AddHandler engine.FadeInComplete, Sub() completed += 1
+        engine.Form = form
+        engine.EndOpacity = 80
+        engine.FadeIncrement = 0.03
+
+        engine.FadeIn()
+
+        Assert.True(NotifierTests.PumpUntil(Function() completed > 0, 3000))
+        Assert.InRange(form.Opacity, 0.8, 0.83)
+    End Sub
+
+    <Fact>
     Public Sub FadeoutWithCloseClosesTheForm()
         Dim completed As Boolean
         AddHandler engine.FadeOutComplete, Sub() completed = True

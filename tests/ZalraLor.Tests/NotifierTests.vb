@@ -52,6 +52,21 @@ Public Class NotifierTests
     End Sub
 
     <Fact>
+    Public Sub ShowAfterACloseDuringTheHoldAnimatesInAgain()
+        notifier.Animate = True
+        notifier.AnimationType = KSPFormNotifier.NotifierAnimationType.Fade
+        notifier.Show()
+        Dim form As KSPFormNotifierForm = Popup()
+        Assert.True(PumpUntil(Function() form.Opacity = 1))
+        GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {New MouseEventArgs(MouseButtons.Left, 1, 385, 27, 0)})
+        Assert.False(form.Visible)
+
+        notifier.Show()
+        Assert.True(PumpUntil(Function() form.Opacity = 1, 3000))
+        Assert.True(form.Visible)
+    End Sub
+
+    <Fact>
     Public Sub MouseUpOnCloseBoxAndMessageRaiseEvents()
         Dim closed, linked As Integer
         AddHandler notifier.Close, Sub() closed += 1

@@ -21,6 +21,10 @@ Public Class TextBoxTests
         Public Sub LeaveTheBox()
             OnLeave(EventArgs.Empty)
         End Sub
+
+        Public Sub EnterTheBox()
+            OnEnter(EventArgs.Empty)
+        End Sub
     End Class
 
     Private ReadOnly form As New Form()
@@ -61,6 +65,22 @@ Public Class TextBoxTests
         Assert.False(box.PressPaste(Keys.Shift Or Keys.Insert))
         Clipboard.SetText("3")
         Assert.True(box.PressPaste(Keys.Control Or Keys.V))
+
+        box.isNumeric = False
+        Clipboard.SetText("plain words")
+        Assert.True(box.PressPaste(Keys.Control Or Keys.V))
+    End Sub
+
+    <Fact>
+    Public Sub EnteringClearsTheTextOnlyWithClearOnFocus()
+        box.Text = "12"
+        box.ClearOnFocus = False
+        box.EnterTheBox()
+        Assert.Equal("12", box.Text)
+
+        box.ClearOnFocus = True
+        box.EnterTheBox()
+        Assert.Equal("", box.Text)
     End Sub
 
     <Fact>
