@@ -135,12 +135,12 @@ End Class
 
         strPath = dSaveImage.FileName
         strExtension = GetExtension(strPath)
-        Select Case strExtension
+        Select Case strExtension.ToLower()
             Case ".bmp"
                 Parent.SaveImageAs(strPath, Imaging.ImageFormat.Bmp)
             Case ".png"
                 Parent.SaveImageAs(strPath, Imaging.ImageFormat.Png)
-            Case ".jpeg"
+            Case ".jpeg", ".jpg"
                 Parent.SaveImageAs(strPath, Imaging.ImageFormat.Jpeg)
             Case ".gif"
                 Parent.SaveImageAs(strPath, Imaging.ImageFormat.Gif)
@@ -162,6 +162,7 @@ End Class
     End Sub
 
     Private Sub tRot90_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tRot90.Click
+        If Parent.Image Is Nothing Then Exit Sub
         ' RotateFlip changes the image in place, so the box needs a repaint afterwards.
         Parent.Image.RotateFlip(RotateFlipType.Rotate90FlipNone)
         ' Only Normal and CenterImage leave the box size alone, so the box is resized here to the
@@ -174,11 +175,13 @@ End Class
     End Sub
 
     Private Sub tFlipX_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tFlipX.Click
+        If Parent.Image Is Nothing Then Exit Sub
         Parent.Image.RotateFlip(RotateFlipType.RotateNoneFlipX)
         Parent.Invalidate()
     End Sub
 
     Private Sub tFlipY_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tFlipY.Click
+        If Parent.Image Is Nothing Then Exit Sub
         Parent.Image.RotateFlip(RotateFlipType.RotateNoneFlipY)
         Parent.Invalidate()
     End Sub

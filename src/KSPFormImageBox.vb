@@ -130,10 +130,11 @@ Public Class KSPFormImageBox
     ''' <returns>True if Successfully Paste an Image from the Clipboard,False if Failed</returns>
     Public Function PasteFromClipboard() As Boolean
         Try
-            ' With no image on the clipboard, GetImage returns Nothing. The box is then cleared
-            ' and True is returned.
-            Me.Image = Clipboard.GetImage
-            PasteFromClipboard = True
+            ' With no image on the clipboard, GetImage returns Nothing. The box then keeps its
+            ' image and False is returned.
+            Dim imgPasted As Image = Clipboard.GetImage
+            If imgPasted IsNot Nothing Then Me.Image = imgPasted
+            PasteFromClipboard = imgPasted IsNot Nothing
         Catch ex As Exception
             PasteFromClipboard = False
         End Try
@@ -328,14 +329,13 @@ Public Class KSPFormImageBox
         End If
         Dim fileName As String = SaveDialog.FileName
         Dim extension As String = GetExtension(fileName)
-        ' Matching is exact and case-sensitive. Only these four lowercase extensions lead to a
-        ' save and an ImageSaved event.
-        Select Case extension
+        ' Matching ignores case. Only these extensions lead to a save and an ImageSaved event.
+        Select Case extension.ToLower()
             Case ".bmp"
                 SaveImageAs(fileName, System.Drawing.Imaging.ImageFormat.Bmp)
             Case ".png"
                 SaveImageAs(fileName, System.Drawing.Imaging.ImageFormat.Png)
-            Case ".jpeg"
+            Case ".jpeg", ".jpg"
                 SaveImageAs(fileName, System.Drawing.Imaging.ImageFormat.Jpeg)
             Case ".gif"
                 SaveImageAs(fileName, System.Drawing.Imaging.ImageFormat.Gif)
@@ -356,6 +356,7 @@ Public Class KSPFormImageBox
     Private Sub cmsrot90_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmsRot90.Click
         ' A 90 degree turn swaps the sides, so a 640x480 image makes the box 480x640. Only Normal
         ' and CenterImage need this, since the other modes size or scale on their own.
+        If Me.Image Is Nothing Then Exit Sub
         Me.Image.RotateFlip(RotateFlipType.Rotate90FlipNone)
         If Me.AutoOrientation = True Then
             If Me.SizeMode = PictureBoxSizeMode.Normal Or Me.SizeMode = PictureBoxSizeMode.CenterImage Then
@@ -366,6 +367,7 @@ Public Class KSPFormImageBox
         Me.Invalidate()
     End Sub
     Private Sub cmsrot180_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmsRot180.Click
+        If Me.Image Is Nothing Then Exit Sub
         Me.Image.RotateFlip(RotateFlipType.Rotate180FlipNone)
         ' A 180 degree turn keeps the image size, so this only snaps the box to the image.
         If Me.SizeMode = PictureBoxSizeMode.Normal Or Me.SizeMode = PictureBoxSizeMode.CenterImage Then
@@ -375,19 +377,22 @@ Public Class KSPFormImageBox
         Me.Invalidate()
     End Sub
     Private Sub cmsrot270_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmsRot270.Click
+        If Me.Image Is Nothing Then Exit Sub
         Me.Image.RotateFlip(RotateFlipType.Rotate270FlipNone)
-        If Me.SizeMode = PictureBoxSizeMode.Normal Or Me.SizeMode = PictureBoxSizeMode.CenterImage Then
+        If Me.AutoOrientation = True AndAlso (Me.SizeMode = PictureBoxSizeMode.Normal Or Me.SizeMode = PictureBoxSizeMode.CenterImage) Then
             Me.Width = Me.Image.Width
             Me.Height = Me.Image.Height
         End If
         Me.Invalidate()
     End Sub
     Private Sub FlipX_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmsFlipx.Click
+        If Me.Image Is Nothing Then Exit Sub
         Me.Image.RotateFlip(RotateFlipType.RotateNoneFlipX)
         Me.Invalidate()
     End Sub
     Private Sub FlipY_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmsFlipy.Click
         ' Rotating 180 and then flipping on X gives the same result as a vertical flip.
+        If Me.Image Is Nothing Then Exit Sub
         Me.Image.RotateFlip(RotateFlipType.Rotate180FlipX)
         Me.Invalidate()
     End Sub

@@ -192,7 +192,7 @@ Partial Public Class KSPFormImageEngine
 
     Public Function NegativeColorMatrix() As ColorMatrix
         Dim cMatrix As New ColorMatrix(New Single()() {New Single() {-1, 0, 0, 0, 0}, New Single() {0, -1, 0, _
-                0, 0}, New Single() {0, 0, -1, 0, 0}, New Single() {0, 0, 0, 1, 0}, New Single() {0, 0, 0, 0, 1}})
+                0, 0}, New Single() {0, 0, -1, 0, 0}, New Single() {0, 0, 0, 1, 0}, New Single() {1, 1, 1, 0, 1}})
 
         Return cMatrix
     End Function
@@ -243,6 +243,8 @@ Partial Public Class KSPFormImageEngine
 
             tempGraphics.DrawImage(bmpOriginal, rect, 0, 0, CurrentImage.Width, CurrentImage.Height, GraphicsUnit.Pixel, tempAttributes)
             tempGraphics.Dispose()
+            bmpOriginal.Dispose()
+            tempAttributes.Dispose()
 
             ' The result is returned through Zoom at the unchanged ZoomFactor, so the view keeps
             ' its current scale.
@@ -274,6 +276,8 @@ Partial Public Class KSPFormImageEngine
 
                     tempGraphics.DrawImage(bmpOriginal, rect, 0, 0, CurrentImage.Width, CurrentImage.Height, GraphicsUnit.Pixel, tempAttributes)
                     tempGraphics.Dispose()
+                    bmpOriginal.Dispose()
+                    tempAttributes.Dispose()
 
                     EffectImage = Zoom(ZoomFactor)
                     RaiseEvent EffectComplete()
@@ -295,6 +299,8 @@ Partial Public Class KSPFormImageEngine
 
                     tempGraphics.DrawImage(bmpOriginal, rect, 0, 0, CurrentImage.Width, CurrentImage.Height, GraphicsUnit.Pixel, tempAttributes)
                     tempGraphics.Dispose()
+                    bmpOriginal.Dispose()
+                    tempAttributes.Dispose()
 
                     EffectImage = Zoom(ZoomFactor)
                     RaiseEvent EffectComplete()
@@ -316,6 +322,8 @@ Partial Public Class KSPFormImageEngine
 
                     tempGraphics.DrawImage(bmpOriginal, rect, 0, 0, CurrentImage.Width, CurrentImage.Height, GraphicsUnit.Pixel, tempAttributes)
                     tempGraphics.Dispose()
+                    bmpOriginal.Dispose()
+                    tempAttributes.Dispose()
 
                     EffectImage = Zoom(ZoomFactor)
                     RaiseEvent EffectComplete()
@@ -383,7 +391,7 @@ Partial Public Class KSPFormImageEngine
         ElseIf (CurrentImage.Width * 2) < ContainerSize.Width And (CurrentImage.Height * 2) < ContainerSize.Height Then
             Return Zoom(2)
         ElseIf (CurrentImage.Width * 2) > ContainerSize.Width And (CurrentImage.Height * 2) > ContainerSize.Height Then
-            Return Zoom(2)
+            Return Zoom(1)
         ElseIf CurrentImage.Width * 1.5 < ContainerSize.Width And (CurrentImage.Height * 2) < ContainerSize.Height Then
             Return Zoom(1.5)
         Else
@@ -475,6 +483,7 @@ Partial Public Class KSPFormImageEngine
         ' called from ExecuteWatermarking, that is the same string as WatermarkLabel.
         bm_source = New Bitmap(CInt(Math.Ceiling(gr_dest.MeasureString(WatermarkText, WatermarkFont).Width)), _
                                CInt(Math.Ceiling(gr_dest.MeasureString(WatermarkText, WatermarkFont).Height)))
+        gr_dest.Dispose()
         gr_dest = Nothing
         gr_dest = Graphics.FromImage(bm_source)
         ' Single-bit rendering leaves each text pixel either fully drawn or transparent, with no
@@ -485,6 +494,7 @@ Partial Public Class KSPFormImageEngine
         CurrentImage = AddWatermark(bm_dest, bm_source, Location)
         bm_dest = Nothing
         bm_source = Nothing
+        gr_dest.Dispose()
         gr_dest = Nothing
 
         RaiseEvent WatermarkCompleted()
@@ -518,6 +528,7 @@ Partial Public Class KSPFormImageEngine
 
         CurrentImage = AddWatermark(bm_dest, bm_source, Location)
         bm_dest = Nothing
+        bm_source.Dispose()
         bm_source = Nothing
 
         RaiseEvent WatermarkCompleted()
@@ -542,7 +553,7 @@ Partial Public Class KSPFormImageEngine
 
         Dim pixelColor, bgColor As Color
 
-        Dim new_dest_im As New Bitmap(CType(OriginalImage.Clone, Bitmap))
+        Dim new_dest_im As New Bitmap(OriginalImage)
         ' This is a transparent canvas the size of the picture, so the watermark drawn on it lines
         ' up pixel for pixel with new_dest_im in the loop below.
         Dim new_source_im As New Bitmap(new_dest_im.Width, new_dest_im.Height)
@@ -620,6 +631,8 @@ Partial Public Class KSPFormImageEngine
 
         WatermarkImage = Nothing
         OriginalImage = Nothing
+        gr_dest_constr.Dispose()
+        new_source_im.Dispose()
         new_source_im = Nothing
         gr_dest_constr = Nothing
 

@@ -71,16 +71,47 @@ Public Class ImageBoxTests
     End Sub
 
     <Fact>
-    Public Sub CopyThenPasteReportsSuccessAndRaisesImagePasted()
+    Public Sub CopyThenPasteOfTextKeepsTheImageAndRaisesImagePasted()
         Dim pasted As Boolean = False
         AddHandler box.ImagePasted, Sub() pasted = True
         box.LoadImage(WritePng(30, 20))
 
         Assert.True(box.CopyToClipboard())
-        ' Mono's clipboard carries no image, so the paste clears the box.
-        Assert.True(box.PasteFromClipboard())
-        Assert.Null(box.Image)
+        Clipboard.SetText("words")
+        Assert.False(box.PasteFromClipboard())
+        Assert.Equal(New Size(30, 20), box.Image.Size)
         Assert.True(pasted)
+    End Sub
+
+    ''' <summary>
+    ''' Types fileName into the next file dialog and presses Save, through the controls of Mono's
+    ''' own dialog form.
+    ''' </summary>
+    Private Shared Sub AnswerDialogWith(fileName As String)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                timer.Dispose()
+                Dim dialog As Form = Application.OpenForms(Application.OpenForms.Count - 1)
+                dialog.Controls.OfType(Of ComboBox).First(Function(c) c.Text = "").Text = fileName
+                dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
+            End Sub
+        timer.Start()
+    End Sub
+
+    <Theory>
+    <InlineData("menu")>
+    <InlineData("toolbar")>
+    Public Sub SaveDialogSavesUpperCaseAndJpgNames(surface As String)
+        box.LoadImage(WritePng(30, 20))
+        For Each pair In {Tuple.Create("A.PNG", ImageFormat.Png), Tuple.Create("b.jpg", ImageFormat.Jpeg)}
+            Dim file As String = Path.Combine(folder, pair.Item1)
+            AnswerDialogWith(file)
+            If surface = "menu" Then box.ImageContextMenu = True : box.ContextMenuStrip.Items("cmsSaveAs").PerformClick() Else ToolButton("tSave").PerformClick()
+            Using back As Image = Image.FromFile(file)
+                Assert.Equal(pair.Item2.Guid, back.RawFormat.Guid)
+            End Using
+        Next
     End Sub
 
     <Theory>
@@ -102,6 +133,17 @@ Public Class ImageBoxTests
         Assert.Equal(Color.Red.ToArgb(), CType(box.Image, Bitmap).GetPixel(1, 1).ToArgb())
         find(names(2)).PerformClick()
         Assert.Equal(Color.Red.ToArgb(), CType(box.Image, Bitmap).GetPixel(1, 28).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub RotateAndFlipWithoutAnImageDoNothing()
+        For Each name As String In {"tRot90", "tFlipX", "tFlipY"}
+            ToolButton(name).PerformClick()
+        Next
+        For Each name As String In {"cmsRot90", "cmsRot180", "cmsRot270", "cmsFlipx", "cmsFlipy"}
+            MenuItem(name).PerformClick()
+        Next
+        Assert.Null(box.Image)
     End Sub
 
     <Fact>

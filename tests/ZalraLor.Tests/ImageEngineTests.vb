@@ -21,7 +21,7 @@ Public Class ImageEngineTests
     <Theory>
     <InlineData(ImageMode.GrayScale, 124, 124, 124)>
     <InlineData(ImageMode.Sepia, 164, 146, 114)>
-    <InlineData(ImageMode.Negative, 56, 156, 206)>
+    <InlineData(ImageMode.Negative, 55, 155, 205)>
     Public Sub EffectImageAppliesItsMatrixAndKeepsUndo(mode As ImageMode, r As Integer, g As Integer, b As Integer)
         SetCurrent(20, 10)
         engine.ZoomIn(1)
@@ -62,6 +62,7 @@ Public Class ImageEngineTests
     <InlineData(1000, 500, 0.25)>
     <InlineData(600, 200, 0.5)>
     <InlineData(150, 100, 2)>
+    <InlineData(300, 200, 1)>
     Public Sub SetImageChoosesZoomForContainer(w As Integer, h As Integer, factor As Double)
         SetCurrent(w, h)
         Dim result As Image = engine.SetImage(New Size(400, 300))
