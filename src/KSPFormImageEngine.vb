@@ -492,9 +492,11 @@ Partial Public Class KSPFormImageEngine
         gr_dest.DrawString(WatermarkLabel, WatermarkFont, Brushes.Black, 0.0!, 0.0!)
 
         CurrentImage = AddWatermark(bm_dest, bm_source, Location)
+        gr_dest.Dispose()
+        bm_source.Dispose()
+        bm_dest.Dispose()
         bm_dest = Nothing
         bm_source = Nothing
-        gr_dest.Dispose()
         gr_dest = Nothing
 
         RaiseEvent WatermarkCompleted()
@@ -527,6 +529,7 @@ Partial Public Class KSPFormImageEngine
         Dim bm_source As New Bitmap(WatermarkImageFileName)
 
         CurrentImage = AddWatermark(bm_dest, bm_source, Location)
+        bm_dest.Dispose()
         bm_dest = Nothing
         bm_source.Dispose()
         bm_source = Nothing
