@@ -27,7 +27,7 @@ Public Class KSPFormTextBox
     Private strWaterText As String = String.Empty
     Private clWaterColor As Color = SystemColors.GrayText
     Private fWaterFont As Font = Nothing
-    Private netType As NumType
+    Private ntNumericType As NumType
     Private bisNumeric As Boolean = False
     Private strReturn As String
 
@@ -146,10 +146,10 @@ Public Class KSPFormTextBox
       Description("Sets the numeric type allowed")> _
                             Public Property NumericType() As NumType
         Get
-            Return netType
+            Return ntNumericType
         End Get
         Set(ByVal Value As NumType)
-            netType = Value
+            ntNumericType = Value
         End Set
     End Property
 
@@ -217,10 +217,8 @@ Public Class KSPFormTextBox
         Select Case m.Msg
             Case WM_SETFOCUS
                 bDrawWater = False
-                Exit Select
             Case WM_KILLFOCUS
                 bDrawWater = True
-                Exit Select
         End Select
         MyBase.WndProc(m)
         If m.Msg = WM_PAINT AndAlso bDrawWater = True AndAlso Me.Text.Length = 0 AndAlso Not (GetStyle(ControlStyles.UserPaint)) Then
@@ -242,15 +240,12 @@ Public Class KSPFormTextBox
             Case HorizontalAlignment.Center
                 flgs = flgs Or TextFormatFlags.HorizontalCenter
                 rTemp.Offset(0, 1)
-                Exit Select
             Case HorizontalAlignment.Left
                 flgs = flgs Or TextFormatFlags.Default
                 rTemp.Offset(1, 1)
-                Exit Select
             Case HorizontalAlignment.Right
                 flgs = flgs Or TextFormatFlags.Right
                 rTemp.Offset(0, 1)
-                Exit Select
         End Select
         TextRenderer.DrawText(g, strWaterText, fWaterFont, rTemp, clWaterColor, Color.Transparent, flgs)
 
@@ -258,40 +253,33 @@ Public Class KSPFormTextBox
 
     Private Function IsValid(ByVal val As String, ByVal user As Boolean) As Boolean
         Dim bFlag As Boolean = True
-        If val.Equals("") OrElse val.Equals([String].Empty) Then
+        If val.Equals("") Then
             Return bFlag
         End If
         If user AndAlso val.Equals("-") Then
             Return bFlag
         End If
         Try
-            Select Case netType
+            Select Case ntNumericType
                 Case NumType.Currency
-                    Dim d As Decimal = [Decimal].Parse(val)
+                    Dim d As Decimal = Decimal.Parse(val)
                     Dim z As Integer = val.IndexOf(".")
                     If Not (z = -1) Then
                         bFlag = val.Substring(z).Length <= 3
                     End If
-                    Exit Select
 
                 Case NumType.Single
-                    Dim f As [Single] = [Single].Parse(val)
-                    Exit Select
+                    Dim f As Single = Single.Parse(val)
                 Case NumType.Double
-                    Dim d As [Double] = [Double].Parse(val)
-                    Exit Select
+                    Dim d As Double = Double.Parse(val)
                 Case NumType.Decimal
-                    Dim d As Decimal = [Decimal].Parse(val)
-                    Exit Select
+                    Dim d As Decimal = Decimal.Parse(val)
                 Case NumType.SmallInteger
                     Dim sInt As Short = Short.Parse(val)
-                    Exit Select
                 Case NumType.Integer
                     Dim i As Integer = Integer.Parse(val)
-                    Exit Select
                 Case NumType.LargeInteger
                     Dim li As Long = Long.Parse(val)
-                    Exit Select
                 Case Else
                     'shouldn't happen
                     Throw New ApplicationException()
@@ -374,28 +362,20 @@ Public Class KSPFormTextBox
 
     Function newRandomNumber(ByVal minimum As Integer, ByVal maximum As Integer) As Integer
         Static rndNumber As New System.Random
-        Dim returnValue As Integer
-        returnValue = rndNumber.Next(minimum, Math.Max(minimum, maximum))
-        Return returnValue
+        Return rndNumber.Next(minimum, Math.Max(minimum, maximum))
     End Function
 
     Function newRandomNumber(ByVal Length As Integer) As Integer
         Static rndNumber As New System.Random
-        Dim returnValue As Integer
-        returnValue = rndNumber.Next(0, Length)
-        Return returnValue
+        Return rndNumber.Next(0, Length)
     End Function
 
     Function newGUID() As System.Guid
-        Dim temp As System.Guid
-        temp = System.Guid.NewGuid
-        Return temp
+        Return System.Guid.NewGuid
     End Function
 
     Function EncryptPassword(ByVal PasswordString As String, ByVal EncryptionFormat As EncryptType) As String
-        Dim pwdhash As String
-        pwdhash = FormsAuthentication.HashPasswordForStoringInConfigFile(PasswordString, EncryptionFormat.ToString())
-        Return pwdhash
+        Return FormsAuthentication.HashPasswordForStoringInConfigFile(PasswordString, EncryptionFormat.ToString())
     End Function
 
     Function GenerateHashDigest(ByVal source As String, ByVal algorithm As HashMethod) As String
@@ -512,7 +492,7 @@ Public Class KSPFormTextBox
         Next i
         rng.Dispose()
 
-        Return New [String](password)
+        Return New String(password)
     End Function
 
     Private Shared Function NextSecure(ByVal rng As RNGCryptoServiceProvider, ByVal minValue As Integer, ByVal maxValue As Integer) As Integer
