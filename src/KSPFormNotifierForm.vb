@@ -11,7 +11,6 @@ Imports ZalraLor.KSPFormNotifier
     Inherits System.Windows.Forms.Form
     Private bMouseOnClose As Boolean = False
     Private bMouseOnLink As Boolean = False
-    Private bMouseOnOptions As Boolean = False
     Private iHeightOfTitle As Integer
     ''' <summary>
     ''' Parent supplies every colour, font, text and layout value, so it must be set before the
@@ -29,7 +28,7 @@ Imports ZalraLor.KSPFormNotifier
         SetStyle(ControlStyles.ResizeRedraw, True)
         SetStyle(ControlStyles.AllPaintingInWmPaint, True)
 
-        MyBase.ShowInTaskbar = False
+        Me.ShowInTaskbar = False
 
     End Sub
 
@@ -117,8 +116,6 @@ Imports ZalraLor.KSPFormNotifier
                 Return New Rectangle((Me.Width - 5) - 12 - 6, 6, 16, 16)
             ElseIf Parent.Style = nStyle.FixedSingle Or Parent.Style = nStyle.None Then
                 Return New Rectangle((Me.Width - 5) - 16, 12 + Parent.SlintHeight, 16, 16)
-            Else
-
             End If
         End Get
     End Property
@@ -212,7 +209,7 @@ Imports ZalraLor.KSPFormNotifier
             End If
             painter.DrawRectangle(New System.Drawing.Pen(Parent.BorderColor), rcBorder)
             If Parent.CloseButton = True Then
-                If Me.bMouseOnClose = True Then 'Draw Hove button
+                If Me.bMouseOnClose = True Then 'Draw hover button
                     painter.FillRectangle(New System.Drawing.SolidBrush(Parent.ButtonHoverColor), rcClose)
                     painter.FillRectangle(New SolidBrush(Color.FromArgb(100, 255, 255, 255)), New Rectangle(rcClose.X, rcClose.Y, rcClose.Width, rcClose.Height / 2.2))
                     painter.DrawRectangle(New System.Drawing.Pen(Parent.ButtonBorderColor), rcClose)
@@ -225,7 +222,7 @@ Imports ZalraLor.KSPFormNotifier
             painter.FillRectangle(SolidClient, rcBounds)
             painter.DrawRectangle(New System.Drawing.Pen(Parent.BorderColor), rcBorder)
             If Parent.CloseButton = True Then
-                If Me.bMouseOnClose = True Then 'Draw Hove button
+                If Me.bMouseOnClose = True Then 'Draw hover button
                     painter.FillRectangle(New System.Drawing.SolidBrush(Parent.ButtonHoverColor), rcClose)
                     painter.FillRectangle(New SolidBrush(Color.FromArgb(100, 255, 255, 255)), New Rectangle(rcClose.X, rcClose.Y, rcClose.Width, rcClose.Height / 2.2))
                     painter.DrawRectangle(New System.Drawing.Pen(Parent.ButtonBorderColor), rcClose)
@@ -266,10 +263,10 @@ Imports ZalraLor.KSPFormNotifier
             painter.FillRectangle(SolidClient, rcAnimate)
 
             'Drawing Region Border
-            Dim bordercliente As Drawing.Brush
-            bordercliente = New Drawing.Drawing2D.LinearGradientBrush(New Rectangle(rcAnimate.X, rcAnimate.Y, 2, rcAnimate.Height), System.Drawing.Color.White, System.Drawing.Color.White, Drawing.Drawing2D.LinearGradientMode.Vertical)
-            Dim Gradientt As Drawing2D.LinearGradientBrush
-            Gradientt = bordercliente
+            Dim clientEdgeBrush As Drawing.Brush
+            clientEdgeBrush = New Drawing.Drawing2D.LinearGradientBrush(New Rectangle(rcAnimate.X, rcAnimate.Y, 2, rcAnimate.Height), System.Drawing.Color.White, System.Drawing.Color.White, Drawing.Drawing2D.LinearGradientMode.Vertical)
+            Dim clientEdgeGradient As Drawing2D.LinearGradientBrush
+            clientEdgeGradient = clientEdgeBrush
 
             ' Dark edge shading, faint at both ends and darkest halfway down.
             Dim blend3 As Drawing2D.ColorBlend = New Drawing2D.ColorBlend(3)
@@ -280,16 +277,16 @@ Imports ZalraLor.KSPFormNotifier
             blend3.Positions(2) = 1.0F
             blend3.Colors(2) = Color.FromArgb(20, 0, 0, 0)
 
-            Gradientt.InterpolationColors = blend3
-            Gradientt = Nothing
+            clientEdgeGradient.InterpolationColors = blend3
+            clientEdgeGradient = Nothing
             ' 3-pixel shaded strips along the left and right inner edges of the client area.
-            painter.FillRectangle(bordercliente, New Rectangle(rcAnimate.X, rcAnimate.Y, 3, rcAnimate.Height))
-            painter.FillRectangle(bordercliente, New Rectangle(rcAnimate.X + rcAnimate.Width - 3, rcAnimate.Y, 3, rcAnimate.Height))
+            painter.FillRectangle(clientEdgeBrush, New Rectangle(rcAnimate.X, rcAnimate.Y, 3, rcAnimate.Height))
+            painter.FillRectangle(clientEdgeBrush, New Rectangle(rcAnimate.X + rcAnimate.Width - 3, rcAnimate.Y, 3, rcAnimate.Height))
             ' 2-pixel dark line along the top of the client area.
             painter.DrawLine(New System.Drawing.Pen(System.Drawing.Color.FromArgb(150, 0, 0, 0), 2), rcAnimate.X, rcAnimate.Y, rcAnimate.X + rcAnimate.Width, rcAnimate.Y)
 
             If Parent.CloseButton = True Then
-                If Me.bMouseOnClose = True Then 'Draw Hove button
+                If Me.bMouseOnClose = True Then 'Draw hover button
                     painter.FillRectangle(New System.Drawing.SolidBrush(Parent.ButtonHoverColor), rcClose)
                     painter.FillRectangle(New SolidBrush(Color.FromArgb(100, 255, 255, 255)), New Rectangle(rcClose.X, rcClose.Y, rcClose.Width, rcClose.Height / 2.2))
                     painter.DrawRectangle(New System.Drawing.Pen(Parent.ButtonBorderColor), rcClose)
