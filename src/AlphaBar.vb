@@ -36,7 +36,7 @@ Public Class coloralphaPropertyEditor
         End If
 
     End Function
-    Private Sub myForm_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles myControl.VisibleChanged
+    Private Sub myControl_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles myControl.VisibleChanged
         If myControl.Visible = False Then
             CloseDropDownWindow()
         End If

@@ -48,7 +48,7 @@ Public Class sheenPropertyEditor
 
     End Function
 
-    Private Sub myForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles myControl.VisibleChanged
+    Private Sub myControl_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles myControl.VisibleChanged
 
         ' Will be true if mycontrol.Close() is called from
         ' within the control - otherwise it'll be false
@@ -104,7 +104,7 @@ Public Class fadedSegmentPropertyEditor
 
     End Function
 
-    Private Sub myForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles myControl.VisibleChanged
+    Private Sub myControl_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles myControl.VisibleChanged
 
         ' Will be true if mycontrol.Close() is called from
         ' within the control - otherwise it'll be false
@@ -192,12 +192,12 @@ Public Class KSPFormFadeEngine
 
     Private iStartOpacityReturn As Integer = 0
     Private iStartOpacity As Single
-    Private iEndopacityReturn As Integer = 100
+    Private iEndOpacityReturn As Integer = 100
     Private iEndOpacity As Single = 1
     Private iSpeed As Integer = 1
     Private iStep As Single = 0.01
     Private iCurrentOpacity As Single
-    Private iCurrentOpacity1 As Single
+    Private iCurrentFadeInOpacity As Single
 
 
     <Category("Settings")> _
@@ -227,8 +227,7 @@ Public Class KSPFormFadeEngine
 
             ' This maps a percentage to a Form opacity, e.g. 37 becomes 0.37. The rounding keeps
             ' it to two places, as the tick handler rounds the opacity it compares with it.
-            Dim myCalcValue As Single = CSng(Value / 100)
-            Me.iStartOpacity = CSng(Math.Round(myCalcValue, 2))
+            Me.iStartOpacity = CSng(Math.Round(Value / 100, 2))
             RaiseEvent StartOpacityChanged()
 
         End Set
@@ -238,17 +237,16 @@ Public Class KSPFormFadeEngine
     Public Property EndOpacity() As Integer
 
         Get
-            Return Me.iEndopacityReturn
+            Return Me.iEndOpacityReturn
         End Get
         Set(ByVal Value As Integer)
 
             If Value < 0 Then Value = 0
             If Value > 100 Then Value = 100
 
-            Me.iEndopacityReturn = Value
+            Me.iEndOpacityReturn = Value
 
-            Dim myCalcValue As Single = CSng(Value / 100)
-            Me.iEndOpacity = CSng(Math.Round(myCalcValue, 2))
+            Me.iEndOpacity = CSng(Math.Round(Value / 100, 2))
             RaiseEvent EndOpacityChanged()
 
         End Set
@@ -350,8 +348,6 @@ Public Class KSPFormFadeEngine
         Me.fFadeOutForm = FadeOutForm
         Me.fFadeInForm = FadeInForm
 
-        Me.fFadeOutForm = FadeOutForm
-
         Me.fFadeInForm.Opacity = Me.iStartOpacity
         ' With StartPosition set to Manual, Show keeps the Location copied on the next line, so
         ' the incoming form appears exactly over the outgoing one.
@@ -433,12 +429,12 @@ Public Class KSPFormFadeEngine
                     RaiseEvent Crossfading()
 
                     Me.iCurrentOpacity = CSng(Math.Round(Me.fFadeOutForm.Opacity, 2))
-                    Me.iCurrentOpacity1 = CSng(Math.Round(Me.fFadeInForm.Opacity, 2))
+                    Me.iCurrentFadeInOpacity = CSng(Math.Round(Me.fFadeInForm.Opacity, 2))
 
                     ' The crossfade stops when either form reaches its target, whichever comes
                     ' first. Only the outgoing form is hidden, and the incoming form keeps
                     ' whatever opacity it has reached.
-                    If Me.iCurrentOpacity <= Me.iStartOpacity Or Me.iCurrentOpacity1 >= Me.iEndOpacity Then
+                    If Me.iCurrentOpacity <= Me.iStartOpacity Or Me.iCurrentFadeInOpacity >= Me.iEndOpacity Then
                         Me.tmAnimate.Stop()
                         Me.fFadeOutForm.Hide()
                         RaiseEvent CrossFadeComplete()
@@ -489,7 +485,7 @@ Public Class integerbarPropertyEditor
 
     End Function
 
-    Private Sub myForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles myControl.VisibleChanged
+    Private Sub myControl_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles myControl.VisibleChanged
 
         ' Will be true if mycontrol.Close() is called from
         ' within the control - otherwise it'll be false

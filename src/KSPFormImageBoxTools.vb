@@ -36,7 +36,7 @@ Partial Public Class toolsalphaPropertyEditor
     ''' <summary>
     ''' The drop-down closes once the slider control hides itself.
     ''' </summary>
-    Private Sub myForm_VisibleChanged(sender As Object, e As System.EventArgs) Handles myControl.VisibleChanged
+    Private Sub myControl_VisibleChanged(sender As Object, e As System.EventArgs) Handles myControl.VisibleChanged
         If myControl.Visible = False Then
             CloseDropDownWindow()
         End If

@@ -29,7 +29,7 @@ Partial Public Class alphabarPropertyEditor
 	#End Region
 	
 	#Region "Private methods"
-	Private Sub myForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles myControl.VisibleChanged
+	Private Sub myControl_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles myControl.VisibleChanged
 		' Hiding the control signals that the drop-down should close.
 		If Not myControl.Visible Then
 			'* close dropdown window
