@@ -24,8 +24,8 @@ Public Class KSPFormImageBox
 
     Private tTools As New KSPFormImageBoxTools(Me)
     ''' <summary>
-    ''' True while the pointer was last seen inside myRect. OnMouseLeave reads it to decide whether
-    ''' to hide the toolbar.
+    ''' True while the pointer was last seen inside rcHoverZone. OnMouseLeave reads it to decide
+    ''' whether to hide the toolbar.
     ''' </summary>
     Private bMouseOn As Boolean = False
     Private bShowMenu As Boolean = True
@@ -63,7 +63,7 @@ Public Class KSPFormImageBox
         Me.Controls.Add(tTools)
     End Sub
 
-    Private ReadOnly Property myRect() As Rectangle
+    Private ReadOnly Property rcHoverZone() As Rectangle
         Get
             ' Hover zone inset from the edges. For a 200x150 box with no padding this is (10, 0,
             ' 180, 140). The outer 10 px at left, right and bottom hide the toolbar.
@@ -74,7 +74,7 @@ Public Class KSPFormImageBox
     Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
         MyBase.OnMouseMove(e)
         If ToolBar = True AndAlso KeepToolBarVisible = False Then
-            If myRect.Contains(e.X, e.Y) Then
+            If rcHoverZone.Contains(e.X, e.Y) Then
                 tTools.Show()
                 bMouseOn = True
             Else
@@ -171,7 +171,7 @@ Public Class KSPFormImageBox
         End Get
         Set(ByVal value As Boolean)
             ' Enabling clears ImageContextMenu. The toolbar then stays hidden until the pointer
-            ' enters myRect.
+            ' enters rcHoverZone.
             If value = True Then
                 ImageContextMenu = False
                 tTools.Visible = True
@@ -399,8 +399,7 @@ Public Class KSPFormImageBox
     Private Sub cmbSize_Select(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbSize.SelectedIndexChanged
         ' These strings must match the cmbSize items in the designer. A renamed item falls through
         ' and leaves SizeMode unchanged.
-        Dim selectmode As String = CStr(cmbSize.SelectedItem)
-        Select Case selectmode
+        Select Case CStr(cmbSize.SelectedItem)
             Case "None"
                 Me.SizeMode = PictureBoxSizeMode.Normal
             Case "Stretch Image"
@@ -425,12 +424,9 @@ Public Class KSPFormImageBox
         End If
     End Sub
     Private Function GetExtension(ByVal strPath As String) As String
-        Dim strResult As String
-        Dim strFile As String
-        strFile = My.Computer.FileSystem.GetName(strPath)
+        Dim strFile As String = My.Computer.FileSystem.GetName(strPath)
         ' Keeps the last dot and everything after it, so "a.b.png" gives ".png". A name with no
         ' dot makes LastIndexOf return -1, and Remove then throws.
-        strResult = strFile.Remove(0, strFile.LastIndexOf("."))
-        Return strResult
+        Return strFile.Remove(0, strFile.LastIndexOf("."))
     End Function
 End Class

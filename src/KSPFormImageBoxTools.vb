@@ -61,8 +61,8 @@ End Class
         GripStyle = ToolStripGripStyle.Hidden
         RenderMode = ToolStripRenderMode.System
         ' Control.BackColor rejects an alpha below 255 unless SupportsTransparentBackColor is set,
-        ' so the SetStyle calls must come before this line. The 120 matches iAlpha.
-        BackColor = Color.FromArgb(120, 200, 200, 200)
+        ' so the SetStyle calls must come before this line.
+        BackColor = clBackColor
     End Sub
 
     Public Property Parent As KSPFormImageBox
