@@ -3,7 +3,7 @@ Imports System.Drawing.Imaging
 Imports System.Drawing.Drawing2D
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
-<System.Drawing.ToolboxBitmap(GetType(KSPFormFadeEngine), "ImageEngine.png")> _
+<System.Drawing.ToolboxBitmap(GetType(KSPFormImageEngine), "ImageEngine.png")> _
 Partial Public Class KSPFormImageEngine
     Inherits System.ComponentModel.Component
 
@@ -484,7 +484,6 @@ Partial Public Class KSPFormImageEngine
         bm_source = New Bitmap(CInt(Math.Ceiling(gr_dest.MeasureString(WatermarkText, WatermarkFont).Width)), _
                                CInt(Math.Ceiling(gr_dest.MeasureString(WatermarkText, WatermarkFont).Height)))
         gr_dest.Dispose()
-        gr_dest = Nothing
         gr_dest = Graphics.FromImage(bm_source)
         ' Single-bit rendering leaves each text pixel either fully drawn or transparent, with no
         ' partly blended edge pixels.

@@ -6,7 +6,7 @@ Imports System.ComponentModel
 ''' holds it for Delay milliseconds. tmAnimation then moves it out. Pointer hover pauses the
 ''' hold.
 ''' </summary>
-<ToolboxBitmap(GetType(KSPFormFadeEngine), "Notifier.png"), _
+<ToolboxBitmap(GetType(KSPFormNotifier), "Notifier.png"), _
 DefaultEvent("LinkClicked")> _
 Public Class KSPFormNotifier
     Inherits Component
@@ -228,7 +228,7 @@ Public Class KSPFormNotifier
         Get
             ' A width of 0 means no size was set; the height is not checked. The fallback is
             ' the image's own size, or 32 by 32 when there is no image.
-            If szImageSize.Width = Nothing Then
+            If szImageSize.Width = 0 Then
                 If Image IsNot Nothing Then
                     Return Image.Size
                 Else
