@@ -86,8 +86,6 @@ Public MustInherit Class PropertyEditorBase
 
         Catch ex As Exception
 
-        Finally
-
         End Try
 
         ' Reached when the context, provider, service or control is missing, or on any exception.
